@@ -320,9 +320,8 @@ Public Class Pokladnica
                         ' rate, department and unit.
                         lRet = CommLib.SetRecord(lCounter.ToString, String.Join(vbTab, New Object() {"0", String.Format("PLU {0}", lCounter), "0", "1", "1", "1", True}))
                         lCounter += 1
-                        ' The counter is clamped so it never passes the maximum reported by
-                        ' GetTableInfo.
-                        If lCounter > CInt(lMaxnumber) Then lCounter = CInt(lMaxnumber)
+                        ' The loop ends once the last record reported by GetTableInfo is written.
+                        If lCounter > CInt(lMaxnumber) Then Exit While
                         lHlavne.LabelPlu2.Text = $"{lCounter} / {lMaxnumber}"
                     End While
 
