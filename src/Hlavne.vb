@@ -175,7 +175,7 @@ Public Class Hlavne
                     Dim lState As List(Of PLU_RecordState) = New List(Of PLU_RecordState)
                     Dim lResult As eCommunicationState = Pokladnica.SetRP_PLUs(Rp, lListPLU, lState)
                     If lResult <> eCommunicationState.AllRight Then
-                        LabelChyba2.Text = lResult.ToString
+                        LabelVysledok.Text = lResult.ToString
                     End If
                 Else
                     LabelVysledok.Text = $"Neboli vybraté/zapísané žiadne karty do RP"
