@@ -9,7 +9,7 @@ Module Start
 	Sub Main()
 		oHlavne = new Hlavne
 		Application.EnableVisualStyles()
-		Application.Run(Hlavne)
+		Application.Run(oHlavne)
 	End Sub
 
 End Module
