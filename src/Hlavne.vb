@@ -120,42 +120,41 @@ Public Class Hlavne
             Exit Sub
         End If
 
-        Dim lListPLU As List(Of PLU) = New List(Of PLU)
-        Dim lLine As String = String.Empty
-        Dim lReader As StreamReader = My.Computer.FileSystem.OpenTextFileReader(lPluFile.FullName)
-        Dim i As Integer
-        Do
-            lLine = lReader.ReadLine
-            i += 1
-            If lLine IsNot Nothing Then
-                ' Each line is semicolon separated with at least nine fields: number, barcode,
-                ' name, price, other-price flag, department, tax rate, unit and link.
-                Dim lPom As String() = lLine.Split(CChar(";"))
-                If lPom IsNot Nothing Then
-                    Dim lPLU As PLU = New PLU
-                    lPLU.NUMBER = CInt(lPom(0))
-                    lPLU.BARCODE = lPom(1)
-                    lPLU.NAME = lPom(2)
-                    ' The dot is turned into a comma before conversion with the current culture. A
-                    ' price of "1.50" becomes "1,50" and reads as 1.5 only where the comma is the
-                    ' decimal separator.
-                    lPLU.PRICE = CDec(Convert.ToDouble(lPom(3).Replace(".", ",")))
-                    ' A value of "2" in this field sets OTHERPRICE to 0. Any other value sets it
-                    ' to 1.
-                    lPLU.OTHERPRICE = If(lPom(4) = "2", 0, 1)
-                    lPLU.DPT = CInt(lPom(5))
-                    lPLU.TAXRATE = CInt(lPom(6))
-                    lPLU.UNIT = CInt(lPom(7))
-                    lPLU.PLU_LINK = CInt(lPom(8))
-                    lListPLU.Add(lPLU)
-                End If
-            Else
-                Exit Do
-            End If
-        Loop
-        lReader.Close()
-
         Try
+            Dim lListPLU As List(Of PLU) = New List(Of PLU)
+            Dim lLine As String = String.Empty
+            Using lReader As StreamReader = My.Computer.FileSystem.OpenTextFileReader(lPluFile.FullName)
+                Dim i As Integer
+                Do
+                    lLine = lReader.ReadLine
+                    i += 1
+                    If lLine IsNot Nothing Then
+                        ' Each line is semicolon separated with at least nine fields: number, barcode,
+                        ' name, price, other-price flag, department, tax rate, unit and link.
+                        Dim lPom As String() = lLine.Split(CChar(";"))
+                        If lPom IsNot Nothing Then
+                            Dim lPLU As PLU = New PLU
+                            lPLU.NUMBER = CInt(lPom(0))
+                            lPLU.BARCODE = lPom(1)
+                            lPLU.NAME = lPom(2)
+                            ' The dot is turned into a comma before conversion with the current culture. A
+                            ' price of "1.50" becomes "1,50" and reads as 1.5 only where the comma is the
+                            ' decimal separator.
+                            lPLU.PRICE = CDec(Convert.ToDouble(lPom(3).Replace(".", ",")))
+                            ' A value of "2" in this field sets OTHERPRICE to 0. Any other value sets it
+                            ' to 1.
+                            lPLU.OTHERPRICE = If(lPom(4) = "2", 0, 1)
+                            lPLU.DPT = CInt(lPom(5))
+                            lPLU.TAXRATE = CInt(lPom(6))
+                            lPLU.UNIT = CInt(lPom(7))
+                            lPLU.PLU_LINK = CInt(lPom(8))
+                            lListPLU.Add(lPLU)
+                        End If
+                    Else
+                        Exit Do
+                    End If
+                Loop
+            End Using
 
             Dim lResultMJ As eCommunicationState
             Dim lResultRT As eCommunicationState

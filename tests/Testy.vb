@@ -67,9 +67,11 @@ Public Class Testy
 	End Sub
 
 	<Fact>
-	Sub ZapisPLU_BezSuboru()
+	Sub ZapisPLU_BezSuboruAleboSNeuplnymRiadkom()
 		Dim lHlavne = Prikaz("COM13", "ZapisPLU")
 		Assert.Equal($"Pozor, chýba súbor {Path.Combine(Cesta, "WPLU.TXT")} ", Text(lHlavne, "LabelVysledok"))
+		Wplu("1;111;Rožok;0.15;1;1;2;1;0", "")
+		Assert.StartsWith("Zlyhal zápis PLU do RP: ", Text(Prikaz("COM13", "ZapisPLU"), "LabelVysledok"))
 	End Sub
 
 	<Fact>
