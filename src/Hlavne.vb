@@ -231,15 +231,15 @@ Public Class Hlavne
                     LabelVysledok.Text = lTaxResult.ToString()
                 End If
             End If
+            ' An empty result list replaces the message only when the register was read or holds no
+            ' PLUs, so a failed read keeps its own.
+            If lData.Count = 0 AndAlso (lResult = eCommunicationState.AllRight OrElse lResult = eCommunicationState.TrzbaNulova) Then
+                LabelVysledok.Text = "Čítanie predaja ukončené. V RP nie je zaregistrovaný predaj!"
+            End If
         Catch ex As Exception
             LabelVysledok.Text = $"Zlyhalo čítanie PLU z RP: {vbCrLf} {ex.Message}"
         Finally
             Me.Cursor = Cursors.Default
-            ' This runs after both success and failure. An empty result list replaces any earlier
-            ' message on the label.
-            If lData.Count = 0 Then
-                LabelVysledok.Text = "Čítanie predaja ukončené. V RP nie je zaregistrovaný predaj!"
-            End If
         End Try
     End Sub
 

@@ -125,6 +125,7 @@ Public Class Testy
 		Assert.Equal("PortOpenningError", Text(Prikaz("LPT1", "ZmazPredajPLU"), "LabelChyba2"))
 		Register("COM20", "PLU|jeden")
 		Assert.Equal("ConnectionFailed", Text(Prikaz("COM20", "ZmazPredajPLU"), "LabelChyba2"))
+		Assert.Equal("ConnectionFailed", Text(Prikaz("COM20", "NahrajPLU"), "LabelVysledok"))
 
 		Dim lPokladnica As New Pokladnica("COM19", "363")
 		Dim lResult = eCommunicationState.AllRight
