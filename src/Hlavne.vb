@@ -137,10 +137,9 @@ Public Class Hlavne
                             lPLU.NUMBER = CInt(lPom(0))
                             lPLU.BARCODE = lPom(1)
                             lPLU.NAME = lPom(2)
-                            ' The dot is turned into a comma before conversion with the current culture. A
-                            ' price of "1.50" becomes "1,50" and reads as 1.5 only where the comma is the
-                            ' decimal separator.
-                            lPLU.PRICE = CDec(Convert.ToDouble(lPom(3).Replace(".", ",")))
+                            ' A dot or a comma is the decimal separator, whatever the current culture:
+                            ' "1.50" and "1,50" both read as 1.5.
+                            lPLU.PRICE = CDec(Convert.ToDouble(lPom(3).Replace(",", "."), Globalization.CultureInfo.InvariantCulture))
                             ' A value of "2" in this field sets OTHERPRICE to 0. Any other value sets it
                             ' to 1.
                             lPLU.OTHERPRICE = If(lPom(4) = "2", 0, 1)

@@ -244,18 +244,17 @@ Public Class Pokladnica
                             Dim lCounter = 0
                             For Each row As String In columnList
                                 lCounter += 1
-                                ' Quantity and amount come with a dot decimal point and are turned
-                                ' to commas before CDec, which assumes a current culture with a
-                                ' comma separator; "2.500" becomes 2.5. Rows where both are zero
-                                ' are left out.
-                                If CDec(row.Split(vbTab)(3).Replace(".", ",")) = 0D AndAlso CDec(row.Split(vbTab)(4).Replace(".", ",")) = 0D Then Continue For
+                                ' Quantity and amount come with a dot decimal point and are read
+                                ' with the invariant culture, whatever the current one; "2.500"
+                                ' becomes 2.5. Rows where both are zero are left out.
+                                If Convert.ToDecimal(row.Split(vbTab)(3), Globalization.CultureInfo.InvariantCulture) = 0D AndAlso Convert.ToDecimal(row.Split(vbTab)(4), Globalization.CultureInfo.InvariantCulture) = 0D Then Continue For
 
                                 lPluList.Add(New PLU(
                                              CInt(row.Split(vbTab)(0)),
                                              row.Split(vbTab)(1),
                                              row.Split(vbTab)(2),
-                                             CDec(row.Split(vbTab)(3).Replace(".", ",")),
-                                             CDec(row.Split(vbTab)(4).Replace(".", ",")),
+                                             Convert.ToDecimal(row.Split(vbTab)(3), Globalization.CultureInfo.InvariantCulture),
+                                             Convert.ToDecimal(row.Split(vbTab)(4), Globalization.CultureInfo.InvariantCulture),
                                              CInt(row.Split(vbTab)(5))
                                              )
                                              )

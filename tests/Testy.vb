@@ -11,9 +11,10 @@ Public Class Testy
 	Private Const Predaj As String = "PLU|1|0.15|Rožok|111|2|1|1|1|0|2.5|0.38"
 	Private Const BezPredaja As String = "PLU|2|1.50|Mlieko|222|1|3|2|0|5|0|0"
 	Private Const Dan As String = "TAXGROUP|1|23.00|1"
+	Private Kultura As String = "sk-SK"
 
 	Private Function Spusti(ParamArray pArgumenty As String()) As Hlavne
-		Thread.CurrentThread.CurrentCulture = New CultureInfo("sk-SK")
+		Thread.CurrentThread.CurrentCulture = New CultureInfo(Kultura)
 		Dim lHlavne As New Hlavne With {.AktualnaCesta = Cesta}
 		GetType(Hlavne).GetField("_Argumenty", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(lHlavne, {"TxtECR.exe"}.Concat(pArgumenty).ToArray)
 		GetType(Hlavne).GetMethod("Inicializacia", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(lHlavne, Nothing)
@@ -54,6 +55,10 @@ Public Class Testy
 		Dim lHlavne = Prikaz("COM11", "ZapisPLU")
 		Assert.Equal("2 / 2", Text(lHlavne, "LabelPlu2"))
 		Assert.Equal({"PLU|1|0.15|Rožok|111|2|1|1|1|0|0|0", "PLU|2|1.50|Mlieko|222|1|3|2|0|5|0|0"}, Zaznamy("COM11"))
+		Kultura = "en-US"
+		File.Delete(Pamat("COM21"))
+		Prikaz("COM21", "ZapisPLU")
+		Assert.Equal(Zaznamy("COM11"), Zaznamy("COM21"))
 	End Sub
 
 	<Fact>
@@ -77,6 +82,9 @@ Public Class Testy
 	<Fact>
 	Sub NahrajPLU_ZapiseLenPredanePLU()
 		Register("COM14", Predaj, BezPredaja, Dan)
+		Prikaz("COM14", "NahrajPLU")
+		Assert.Equal({"1;111;Rožok;0;0;2;2.5;0.38"}, File.ReadAllLines(Path.Combine(Cesta, "PLU.TXT")))
+		Kultura = "en-US"
 		Prikaz("COM14", "NahrajPLU")
 		Assert.Equal({"1;111;Rožok;0;0;2;2.5;0.38"}, File.ReadAllLines(Path.Combine(Cesta, "PLU.TXT")))
 	End Sub
