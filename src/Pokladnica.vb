@@ -190,7 +190,7 @@ Public Class Pokladnica
                             lHlavne.LabelPlu2.Text = $"{c} / {lPluList.Count}"
                         Next
                     End If
-                    lResult = lRet
+                    If lRet <> eGRetVal.RET_OK Then lResult = eCommunicationState.MakeFinalReport
                     CommLib.CloseTable()
                 End If
                 CommLib.Disconnect()

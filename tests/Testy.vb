@@ -68,6 +68,7 @@ Public Class Testy
 		Dim lHlavne = Prikaz("COM12", "ZapisPLU")
 		Assert.Equal("1 / 3", Text(lHlavne, "LabelPlu2"))
 		Assert.StartsWith("PLU 51-", Text(lHlavne, "LabelChyba2"))
+		Assert.Equal("MakeFinalReport", Text(lHlavne, "LabelVysledok"))
 		Assert.Equal({"PLU|1|0.15|Rožok|111|2|1|1|1|0|0|0"}, Zaznamy("COM12"))
 	End Sub
 
