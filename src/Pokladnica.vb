@@ -376,7 +376,7 @@ Public Class Pokladnica
                     ' The column count is passed so ItemInfo receives the width of the
                     ' tab-separated value.
                     lValueList.Add(New ItemInfo(ID, DPT_NAME, lColumns.Count))
-                    While lRet <> eGRetVal.EMPTY_SET
+                    While lRet = eGRetVal.RET_OK
                         lRet = CommLib.GetNextRecord(ID, DPT_NAME)
                         If lRet = eGRetVal.RET_OK Then lValueList.Add(New ItemInfo(ID, DPT_NAME, lColumns.Count))
                     End While
