@@ -375,7 +375,7 @@ Public Class Pokladnica
                     lRet = CommLib.GetFirstRecord(ID, DPT_NAME)
                     ' The column count is passed so ItemInfo receives the width of the
                     ' tab-separated value.
-                    lValueList.Add(New ItemInfo(ID, DPT_NAME, lColumns.Count))
+                    If lRet = eGRetVal.RET_OK Then lValueList.Add(New ItemInfo(ID, DPT_NAME, lColumns.Count))
                     While lRet = eGRetVal.RET_OK
                         lRet = CommLib.GetNextRecord(ID, DPT_NAME)
                         If lRet = eGRetVal.RET_OK Then lValueList.Add(New ItemInfo(ID, DPT_NAME, lColumns.Count))
