@@ -347,16 +347,16 @@ Public Class Pokladnica
     End Function
     Private Function OpenTable(lTableName As String, ByRef lResult As eCommunicationState) As Boolean
         Dim openResult As eGRetVal = CommLib.OpenTable(lTableName)
-        ' TABLE_ALREADY_OPEN and NO_FILTER_COLUMN count as a usable open table. TABLE_UNKNOWN maps
-        ' to TableNotSupported, and any other code to TableNotReaded.
-        If openResult <> eGRetVal.TABLE_ALREADY_OPEN AndAlso openResult <> eGRetVal.NO_FILTER_COLUMN Then
+        ' RET_OK, TABLE_ALREADY_OPEN, NO_FILTER_COLUMN and code 4112 count as a usable open table.
+        ' TABLE_UNKNOWN maps to TableNotSupported, and any other code to TableNotReaded.
+        If openResult <> eGRetVal.RET_OK AndAlso openResult <> eGRetVal.TABLE_ALREADY_OPEN AndAlso openResult <> eGRetVal.NO_FILTER_COLUMN AndAlso openResult <> CType(4112, eGRetVal) Then
             If openResult = eGRetVal.TABLE_UNKNOWN Then
                 lResult = eCommunicationState.TableNotSupported
             Else
                 lResult = eCommunicationState.TableNotReaded
             End If
         End If
-        Return openResult = eGRetVal.TABLE_ALREADY_OPEN OrElse openResult = eGRetVal.NO_FILTER_COLUMN OrElse openResult = CType(4112, eGRetVal)
+        Return openResult = eGRetVal.RET_OK OrElse openResult = eGRetVal.TABLE_ALREADY_OPEN OrElse openResult = eGRetVal.NO_FILTER_COLUMN OrElse openResult = CType(4112, eGRetVal)
     End Function
 
     ''' <summary>
