@@ -217,7 +217,8 @@ Public Class Pokladnica
                     Dim lRowCount = CommLib.GetRecordCount()
                     Dim lCancel = False '  Ak true rusí sa načítavanie
                     Dim lIndex As Integer = 0
-                    ' With no rows, the result is TrzbaNulova and lPluList is not replaced.
+                    ' With no rows, the result is TrzbaNulova, and when the header can't be set,
+                    ' TableNotReaded; lPluList is not replaced in either case.
                     If lRet = eGRetVal.RET_OK AndAlso lRowCount > 0 Then
                         lRet = CommLib.GetFirstRecord(PLU_NAME, PLU_KOD)
                         lHlavne.LabelPlu2.Text = $"{lIndex.ToString} / {lRowCount.ToString}"
@@ -266,6 +267,8 @@ Public Class Pokladnica
 
                     ElseIf Not (lRowCount > 0) Then
                         lResult = eCommunicationState.TrzbaNulova
+                    Else
+                        lResult = eCommunicationState.TableNotReaded
                     End If
 
                     CommLib.CloseTable()
