@@ -317,7 +317,8 @@ Public Class Pokladnica
                     Dim lCounter As Integer = 1
                     Dim lMaxnumber As String = String.Empty
                     Dim tableRet As eGRetVal = CommLib.GetTableInfo("programmable", lMaxnumber)
-                    While lRet = eGRetVal.RET_OK
+                    If tableRet <> eGRetVal.RET_OK Then lResult = eCommunicationState.TableNotReaded
+                    While lRet = eGRetVal.RET_OK AndAlso tableRet = eGRetVal.RET_OK
                         ' Placeholder record: price 0, name "PLU n", barcode 0, and 1 for tax
                         ' rate, department and unit.
                         lRet = CommLib.SetRecord(lCounter.ToString, String.Join(vbTab, New Object() {"0", String.Format("PLU {0}", lCounter), "0", "1", "1", "1", True}))
