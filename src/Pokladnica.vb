@@ -327,6 +327,7 @@ Public Class Pokladnica
                         If lCounter > CInt(lMaxnumber) Then Exit While
                         lHlavne.LabelPlu2.Text = $"{lCounter} / {lMaxnumber}"
                     End While
+                    If lRet <> eGRetVal.RET_OK Then lResult = eCommunicationState.MakeFinalReport
 
 
                     CommLib.CloseTable()
