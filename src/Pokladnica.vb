@@ -354,14 +354,15 @@ Public Class Pokladnica
         Dim openResult As eGRetVal = CommLib.OpenTable(lTableName)
         ' RET_OK, TABLE_ALREADY_OPEN, NO_FILTER_COLUMN and code 4112 count as a usable open table.
         ' TABLE_UNKNOWN maps to TableNotSupported, and any other code to TableNotReaded.
-        If openResult <> eGRetVal.RET_OK AndAlso openResult <> eGRetVal.TABLE_ALREADY_OPEN AndAlso openResult <> eGRetVal.NO_FILTER_COLUMN AndAlso openResult <> CType(4112, eGRetVal) Then
+        Dim lOpened As Boolean = openResult = eGRetVal.RET_OK OrElse openResult = eGRetVal.TABLE_ALREADY_OPEN OrElse openResult = eGRetVal.NO_FILTER_COLUMN OrElse openResult = CType(4112, eGRetVal)
+        If Not lOpened Then
             If openResult = eGRetVal.TABLE_UNKNOWN Then
                 lResult = eCommunicationState.TableNotSupported
             Else
                 lResult = eCommunicationState.TableNotReaded
             End If
         End If
-        Return openResult = eGRetVal.RET_OK OrElse openResult = eGRetVal.TABLE_ALREADY_OPEN OrElse openResult = eGRetVal.NO_FILTER_COLUMN OrElse openResult = CType(4112, eGRetVal)
+        Return lOpened
     End Function
 
     ''' <summary>
