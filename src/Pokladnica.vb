@@ -47,16 +47,13 @@ Public Class Pokladnica
     ''' an earlier IncorrectRPSelected.
     ''' </summary>
     Public Function Inicializacia(lRP As tRp, ByRef lResult As eCommunicationState) As Boolean
-        Dim initResult As eGRetVal = CommLib.Initialize(lRP.Krajina.ToString())
-        Dim translatedType = lRP.Typ
-        Dim setObjectResult = CommLib.SetActiveCashRegister(translatedType)
-        If setObjectResult <> eGRetVal.RET_OK Then lResult = eCommunicationState.IncorrectRPSelected
+        CommLib.Initialize(lRP.Krajina.ToString())
+        If CommLib.SetActiveCashRegister(lRP.Typ) <> eGRetVal.RET_OK Then lResult = eCommunicationState.IncorrectRPSelected
         ' set port name
         If String.IsNullOrEmpty(lRP.Port) Then
             lResult = eCommunicationState.PortNeuvedeny
         Else
-            Dim resu As eGRetVal = CommLib.SetConfigValue("port", lRP.Port.ToString)
-            If resu <> eGRetVal.RET_OK Then lResult = eCommunicationState.PortOpenningError ' Tento port má problémy
+            If CommLib.SetConfigValue("port", lRP.Port) <> eGRetVal.RET_OK Then lResult = eCommunicationState.PortOpenningError ' Tento port má problémy
         End If
 
         ' lResult is ByRef and only moved away from AllRight, so callers must pass AllRight in. A
