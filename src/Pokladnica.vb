@@ -201,12 +201,12 @@ Public Class Pokladnica
         If Inicializacia(lRP, lResult) Then
             If ConnectToRP(lResult) = True Then
                 If OpenTable("PLU", lResult) = True Then
-                    Dim PLU_NAME As String = String.Empty
-                    Dim PLU_KOD As String = String.Empty
-                    Dim columnList As New List(Of String)
+                    Dim PLU_NUMBER As String = String.Empty
+                    Dim PLU_VALUES As String = String.Empty
+                    Dim rowList As New List(Of String)
 
-                    Dim lTextValRow As String = String.Empty
-                    Dim lRet As eGRetVal = CommLib.GetHeader(lTextValRow)
+                    Dim lHeader As String = String.Empty
+                    Dim lRet As eGRetVal = CommLib.GetHeader(lHeader)
                     ' Each row read is the record key followed by these five columns, so split
                     ' indexes 0 to 5 are number, name, barcode, quantity, amount and tax rate.
                     lRet = CommLib.SetHeader(String.Join(vbTab, New String() {"PLU_NAME", "PLU_BARCODE", "PLU_QUANTITY", "PLU_AMOUNT", "PLU_TAXRATE"}))
@@ -217,13 +217,13 @@ Public Class Pokladnica
                     ' With no rows, the result is TrzbaNulova, and when the header can't be set,
                     ' TableNotReaded; lPluList is not replaced in either case.
                     If lRet = eGRetVal.RET_OK AndAlso lRowCount > 0 Then
-                        lRet = CommLib.GetFirstRecord(PLU_NAME, PLU_KOD)
+                        lRet = CommLib.GetFirstRecord(PLU_NUMBER, PLU_VALUES)
                         lHlavne.LabelPlu2.Text = $"{lIndex.ToString} / {lRowCount.ToString}"
                         While lRet <> eGRetVal.EMPTY_SET
                             ' Rows are only collected here and parsed after the loop, so a read
                             ' error leaves the caller with an empty list instead of a partial one.
-                            columnList.Add(String.Join(vbTab, New String() {PLU_NAME, PLU_KOD}))
-                            lRet = CommLib.GetNextRecord(PLU_NAME, PLU_KOD)
+                            rowList.Add(String.Join(vbTab, New String() {PLU_NUMBER, PLU_VALUES}))
+                            lRet = CommLib.GetNextRecord(PLU_NUMBER, PLU_VALUES)
                             lIndex += 1
                             ' Any code other than RET_OK or EMPTY_SET aborts the read and reports
                             ' ConnectionFailed.
@@ -240,7 +240,7 @@ Public Class Pokladnica
                         lPluList = New List(Of PLU)
                         If lCancel = False Then
                             Dim lCounter = 0
-                            For Each row As String In columnList
+                            For Each row As String In rowList
                                 lCounter += 1
                                 ' Quantity and amount come with a dot decimal point and are read
                                 ' with the invariant culture, whatever the current one; "2.500"
@@ -374,14 +374,14 @@ Public Class Pokladnica
                     ' Columns are tab-joined into one header, and a single column is passed as is.
                     Dim lRet As eGRetVal = CommLib.SetHeader(If(lColumns.Count > 1, String.Join(vbTab, lColumns), lColumns(0)))
                     Dim ID = "0"
-                    Dim DPT_NAME As String = String.Empty
-                    lRet = CommLib.GetFirstRecord(ID, DPT_NAME)
+                    Dim VALUES As String = String.Empty
+                    lRet = CommLib.GetFirstRecord(ID, VALUES)
                     ' The column count is passed so ItemInfo receives the width of the
                     ' tab-separated value.
-                    If lRet = eGRetVal.RET_OK Then lValueList.Add(New ItemInfo(ID, DPT_NAME, lColumns.Count))
+                    If lRet = eGRetVal.RET_OK Then lValueList.Add(New ItemInfo(ID, VALUES, lColumns.Count))
                     While lRet = eGRetVal.RET_OK
-                        lRet = CommLib.GetNextRecord(ID, DPT_NAME)
-                        If lRet = eGRetVal.RET_OK Then lValueList.Add(New ItemInfo(ID, DPT_NAME, lColumns.Count))
+                        lRet = CommLib.GetNextRecord(ID, VALUES)
+                        If lRet = eGRetVal.RET_OK Then lValueList.Add(New ItemInfo(ID, VALUES, lColumns.Count))
                     End While
                     CommLib.CloseTable()
                 End If
