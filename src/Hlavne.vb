@@ -124,10 +124,8 @@ Public Class Hlavne
             Dim lListPLU As List(Of PLU) = New List(Of PLU)
             Dim lLine As String = String.Empty
             Using lReader As StreamReader = My.Computer.FileSystem.OpenTextFileReader(lPluFile.FullName)
-                Dim i As Integer
                 Do
                     lLine = lReader.ReadLine
-                    i += 1
                     If lLine IsNot Nothing Then
                         ' Each line is semicolon separated with at least nine fields: number, barcode,
                         ' name, price, other-price flag, department, tax rate, unit and link.

@@ -178,7 +178,7 @@ Public Class Pokladnica
 
                             Else
                                 lHlavne.LabelChyba1.Text = "CHYBA:"
-                                lHlavne.LabelChyba2.Text = $"PLU {lPLU.NUMBER}-{lRet.ToString}"
+                                lHlavne.LabelChyba2.Text = $"PLU {lPLU.NUMBER}-{lRet}"
                                 ' Stops at the first rejected PLU, and the products after it are
                                 ' not sent. The counter shows only products that were accepted.
                                 Exit For
@@ -210,7 +210,7 @@ Public Class Pokladnica
                     ' Each row read is the record key followed by these five columns, so split
                     ' indexes 0 to 5 are number, name, barcode, quantity, amount and tax rate.
                     lRet = CommLib.SetHeader(String.Join(vbTab, New String() {"PLU_NAME", "PLU_BARCODE", "PLU_QUANTITY", "PLU_AMOUNT", "PLU_TAXRATE"}))
-                    Dim lFilterRet As eGRetVal = CommLib.SetFilter(Nothing, Nothing, True)
+                    CommLib.SetFilter(Nothing, Nothing, True)
                     Dim lRowCount = CommLib.GetRecordCount()
                     Dim lCancel = False '  Ak true rusí sa načítavanie
                     Dim lIndex As Integer = 0
@@ -218,7 +218,7 @@ Public Class Pokladnica
                     ' TableNotReaded; lPluList is not replaced in either case.
                     If lRet = eGRetVal.RET_OK AndAlso lRowCount > 0 Then
                         lRet = CommLib.GetFirstRecord(PLU_NUMBER, PLU_VALUES)
-                        lHlavne.LabelPlu2.Text = $"{lIndex.ToString} / {lRowCount.ToString}"
+                        lHlavne.LabelPlu2.Text = $"{lIndex} / {lRowCount}"
                         While lRet <> eGRetVal.EMPTY_SET
                             ' Rows are only collected here and parsed after the loop, so a read
                             ' error leaves the caller with an empty list instead of a partial one.
@@ -233,15 +233,13 @@ Public Class Pokladnica
                                 Exit While
                             End If
 
-                            lHlavne.LabelPlu2.Text = $"{lIndex.ToString} / {lRowCount.ToString}"
+                            lHlavne.LabelPlu2.Text = $"{lIndex} / {lRowCount}"
                         End While
                         ' lPluList is replaced only when the header was set and the register
                         ' reported rows. Otherwise the caller's list is left as it was.
                         lPluList = New List(Of PLU)
                         If lCancel = False Then
-                            Dim lCounter = 0
                             For Each row As String In rowList
-                                lCounter += 1
                                 ' Quantity and amount come with a dot decimal point and are read
                                 ' with the invariant culture, whatever the current one; "2.500"
                                 ' becomes 2.5. Rows where both are zero are left out.
