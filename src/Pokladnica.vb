@@ -342,7 +342,7 @@ Public Class Pokladnica
     ''' </summary>
     Private Function ConnectToRP(ByRef lResult As eCommunicationState) As Boolean
         Dim result As eGRetVal = CommLib.Connect(Nothing, Nothing)
-        If result <> 0 AndAlso result <> eGRetVal.ALREADY_CONNECTED Then lResult = eCommunicationState.ConnectionFailed
+        If result <> eGRetVal.RET_OK AndAlso result <> eGRetVal.ALREADY_CONNECTED Then lResult = eCommunicationState.ConnectionFailed
         Return lResult = eCommunicationState.AllRight
     End Function
     Private Function OpenTable(lTableName As String, ByRef lResult As eCommunicationState) As Boolean
