@@ -20,8 +20,8 @@ Public Class Hlavne
     ''' </summary>
     ''' <remarks></remarks>
     Private Function Inicializacia() As Boolean
-        Dim V1 As Boolean = ArgumentySpracuj()
-        If V1 Then
+        Dim lArgumentyOK As Boolean = ArgumentySpracuj()
+        If lArgumentyOK Then
             LabelPort2.Text = Port
             LabelPrikaz2.Text = Prikaz
         End If
@@ -34,7 +34,7 @@ Public Class Hlavne
             .Krajina = eCountryCode.SK
         }
 
-        Dim V2 As Boolean = Pokladnica.Inicializacia(Rp, lResult)
+        Dim lPokladnicaOK As Boolean = Pokladnica.Inicializacia(Rp, lResult)
 
         Select Case Prikaz
             ' Both commands read item sales from the register into PLU.TXT.
@@ -50,7 +50,7 @@ Public Class Hlavne
                 LabelVysledok.Text = "Zadaný nesprávny príkaz!"
         End Select
 
-        Return V1 And V2
+        Return lArgumentyOK And lPokladnicaOK
     End Function
 
     Private Sub VymazaniePLU()
