@@ -83,12 +83,12 @@ Public Class Pokladnica
     Public Function GetListRP(lCountryCode As String) As List(Of ItemRP) Implements IRp.GetListRP
         rpList = New List(Of ItemRP)
         If CommLib.Initialize(lCountryCode) = eGRetVal.RET_OK Then
-            Dim lRet As Integer = CommLib.GetCashRegisterCount()
+            Dim lCount As Integer = CommLib.GetCashRegisterCount()
             Dim UID As eCashRegisterUID
             Dim Name As String = String.Empty
             ' Register indexes run from 1 to the count inclusive. Entries whose name can't be read
             ' are skipped.
-            For I = 1 To lRet
+            For I = 1 To lCount
                 If CommLib.GetCashRegisterName(I, UID, Name) = eGRetVal.RET_OK Then
                     rpList.Add(New ItemRP With {.ID = UID, .Nazov = Name})
                 End If
@@ -166,7 +166,7 @@ Public Class Pokladnica
                     ' below.
                     Dim lRet As eGRetVal = CommLib.SetHeader(String.Join(vbTab, New String() {"PLU_PRICE", "PLU_NAME", "PLU_BARCODE", "PLU_TAXRATE", "PLU_DPT", "PLU_UNIT", "PLU_OTHERPRICE", "PLU_LINK"}))
                     If lRet = eGRetVal.RET_OK Then
-                        Dim c = 0
+                        Dim lCounter = 0
                         For Each lPLU As PLU In lPluList
                             ' Always two decimals with a dot separator, whatever the culture: 1.5
                             ' is sent as "1.50", and 12 as "12.00".
@@ -183,8 +183,8 @@ Public Class Pokladnica
                                 ' not sent. The counter shows only products that were accepted.
                                 Exit For
                             End If
-                            c += 1
-                            lHlavne.LabelPlu2.Text = $"{c} / {lPluList.Count}"
+                            lCounter += 1
+                            lHlavne.LabelPlu2.Text = $"{lCounter} / {lPluList.Count}"
                         Next
                     End If
                     If lRet <> eGRetVal.RET_OK Then lResult = eCommunicationState.MakeFinalReport
