@@ -37,7 +37,7 @@ Public Class Pokladnica
         CommLib = New CCommLib
     End Sub
 
-#Region "VFunkczia"
+#Region "Funkcie"
 
 #Region "Normal User"
 #Region "Initializácia a pomocne funkcie"
@@ -151,7 +151,7 @@ Public Class Pokladnica
 
 #End Region
 
-#Region "HOTOVE PLU"
+#Region "PLU"
     ''' <summary>
     ''' lLogResult is always reset to a new list. The Hlavne labels are Windows Forms controls, so
     ''' this must run on the UI thread.
