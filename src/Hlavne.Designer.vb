@@ -2,7 +2,7 @@
 Partial Class Hlavne
     Inherits System.Windows.Forms.Form
 
-    'Form esplementuje funkciu dispose, aby sa vyčistil zoznam komponentov.
+    'Form prepisuje metódu Dispose, aby sa vyčistil zoznam komponentov.
     <System.Diagnostics.DebuggerNonUserCode()>
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
         Try

@@ -290,7 +290,7 @@ Public Class Hlavne
         If Not pArgument.ToLower.Contains(pNazov.ToLower) Then Exit Sub
         If pArgument.Length < pNazov.Length + 2 Then Exit Sub
 
-        pPremenna = pArgument.Substring(pNazov.Length + 2) ' + 2 == (  =   ) 
+        pPremenna = pArgument.Substring(pNazov.Length + 2) ' + 2 za "/" a "="
 
     End Sub
 #End Region
